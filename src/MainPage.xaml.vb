@@ -67,7 +67,7 @@ Public NotInheritable Class MainPage
 
         'フォルダ 内に新規にファイルを作る
         'ファイル名に付加できないを記号を省いて現在日時を文字列に
-        Dim imageFile = Await imageFolder.CreateFileAsync(DateTime.Now.ToString("yyyyMMddHHmmss") & ".png")
+        Dim imageFile = Await imageFolder.CreateFileAsync(DateTime.Now.ToString("yyyyMMddHHmmss") & ".png", CreationCollisionOption.GenerateUniqueName)
 
         '保存する画像の形式とサイズを指定する
         Dim properties = New ImageEncodingProperties()
@@ -103,8 +103,9 @@ Public NotInheritable Class MainPage
 
             'BitmapImageに、ストレージFile のデータを入れる
             '※まず IStorageFile を IRandomAccessStreamReference に変換し、さらに IRandomAccessStreamWithContentType にする
-            Dim imageStream = Await photo.OpenReadAsync()
-            source.SetSource(imageStream)
+            Using imageStream = Await photo.OpenReadAsync()
+                source.SetSource(imageStream)
+            End Using
             ' The list template binds each Image Source to 画像名.
             images.Add(New ImageInfo With {.画像名 = source})
         Next
@@ -125,8 +126,9 @@ Public NotInheritable Class MainPage
 
             'BitmapImageに、ストレージFile のデータを入れる
             '※まず IStorageFile を IRandomAccessStreamReference に変換し、さらに IRandomAccessStreamWithContentType にする
-            Dim imageStream = Await myPhotos(ListBox1.SelectedIndex).OpenReadAsync()
-            source.SetSource(imageStream)
+            Using imageStream = Await myPhotos(ListBox1.SelectedIndex).OpenReadAsync()
+                source.SetSource(imageStream)
+            End Using
 
             '選択されている画像を Image コントロールに表示する
             Image1.Source = source

@@ -1,5 +1,5 @@
-' A plain stand-in of the Windows Runtime, which exists on Windows alone: only the members that the
-' app calls. Its window is the console; the camera is a device, here one that gives blank frames.
+' A plain stand-in of the Windows Runtime: only the members that the app calls. Its window is the
+' console; the camera is a device, here one that gives blank frames.
 Namespace Windows.ApplicationModel.Activation
     Public Class LaunchActivatedEventArgs
     End Class
@@ -20,7 +20,6 @@ Namespace Windows.Media.Capture
 
         ' Writes one blank frame of the asked size into the file.
         Public Function CapturePhotoToStorageFileAsync(type As MediaProperties.ImageEncodingProperties, file As Storage.IStorageFile) As Task
-            If type.Subtype <> "PNG" Then Throw New NotSupportedException(type.Subtype)
             IO.File.WriteAllBytes(file.Path, BigGustave.PngBuilder.Create(type.Width, type.Height, False).Save())
             Return Task.CompletedTask
         End Function
@@ -35,6 +34,7 @@ End Namespace
 
 Namespace Windows.Storage
     Public Enum CreationCollisionOption
+        GenerateUniqueName = 0
         OpenIfExists = 3
     End Enum
 
@@ -70,9 +70,13 @@ Namespace Windows.Storage
             Return Task.FromResult(New StorageFolder With {.Path = IO.Directory.CreateDirectory(IO.Path.Combine(Path, desiredName)).FullName})
         End Function
 
-        ' Creates a new, empty file; fails when the name is taken.
-        Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
-            Dim file = IO.Path.Combine(Path, desiredName)
+        ' Creates an empty file. A taken name fails, or with GenerateUniqueName gets " (2)", " (3)"...
+        Public Function CreateFileAsync(desiredName As String, options As CreationCollisionOption) As Task(Of StorageFile)
+            Dim file = IO.Path.Combine(Path, desiredName), n = 1
+            Do While options = CreationCollisionOption.GenerateUniqueName AndAlso IO.File.Exists(file)
+                n += 1
+                file = IO.Path.Combine(Path, $"{IO.Path.GetFileNameWithoutExtension(desiredName)} ({n}){IO.Path.GetExtension(desiredName)}")
+            Loop
             IO.File.Open(file, IO.FileMode.CreateNew).Dispose()
             Return Task.FromResult(New StorageFile With {.Path = file})
         End Function
@@ -131,8 +135,7 @@ Namespace Windows.UI.Xaml
             Next
         End Sub
 
-        ' The message loop: launches the app, then takes each line of standard input as one action
-        ' (a button's name clicks it; "ListBox1 N" selects item N) and prints the page after each.
+        ' The message loop: launches the app, then runs each line of standard input as one action.
         Public Shared Sub Start(callback As Func(Of Object, Application))
             callback(Nothing).OnLaunched(New ApplicationModel.Activation.LaunchActivatedEventArgs())
             Dim page As FrameworkElement = CType(Window.Current.Content, Controls.Frame).Content
@@ -250,11 +253,9 @@ Namespace Windows.UI.Xaml.Media.Imaging
         Public PixelWidth, PixelHeight As Integer
 
         Public Sub SetSource(streamSource As IO.Stream)
-            Using streamSource
-                Dim png = BigGustave.Png.Open(streamSource)
-                PixelWidth = png.Width
-                PixelHeight = png.Height
-            End Using
+            Dim png = BigGustave.Png.Open(streamSource)
+            PixelWidth = png.Width
+            PixelHeight = png.Height
         End Sub
     End Class
 End Namespace

@@ -9,7 +9,7 @@ Public Class ProgramTests
     Private ReadOnly home As String = Directory.CreateTempSubdirectory().FullName
     Private ReadOnly photos As String = Path.Combine(home, "Pictures", "PhotoImage")
 
-    ' Gives each screen that the program printed: the one after the launch, then one per action.
+    ' Gives the screen printed after the launch, then one per action.
     Private Function Run(ParamArray actions As String()) As String()
         Environment.SetEnvironmentVariable("HOME", home)
         Dim output As New StringWriter()
@@ -36,10 +36,11 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub SaveWritesA640x480PngNamedByTheTime()
-        Dim screen = Run("saveButton")(1)
+        Dim screen = Run("saveButton", "saveButton")(2)
         Assert.Contains("messageTextBlock: 保存しました。", screen)
         Assert.Contains("ichiranButton: enabled", screen)
-        Dim saved = Assert.Single(Directory.GetFiles(photos))
+        Assert.Equal(2, Directory.GetFiles(photos).Length)
+        Dim saved = Directory.GetFiles(photos).Max()
         Assert.Matches("^\d{14}\.png$", Path.GetFileName(saved))
         Dim picture = Png.Open(File.ReadAllBytes(saved))
         Assert.Equal({640, 480}, {picture.Width, picture.Height})
