@@ -46,9 +46,8 @@ Public NotInheritable Class MainPage
             CreateFolderAsync("PhotoImage", CreationCollisionOption.OpenIfExists)
 
         'フォルダ 内のファイルの一覧を得る
-        Dim folder = imageFolder
         ' The folder was just opened or created, so an empty result means no photos yet.
-        myPhotos = Await folder.GetFilesAsync()
+        myPhotos = Await imageFolder.GetFilesAsync()
 
         '写真が一枚もない場合は、[ 一覧表示 ] ボタンは使用不可にする
         If myPhotos.Count > 0 Then
@@ -91,10 +90,9 @@ Public NotInheritable Class MainPage
             CreateFolderAsync("PhotoImage", CreationCollisionOption.OpenIfExists)
 
         'フォルダ 内のファイルの一覧を得る
-        Dim folder = imageFolder
         ' Reloading here keeps myPhotos in the same order as the list items, so a ListBox1 index
         ' picks the matching file, and shots saved since the page opened are included.
-        myPhotos = Await folder.GetFilesAsync()
+        myPhotos = Await imageFolder.GetFilesAsync()
 
         Dim images As New List(Of ImageInfo)
         For Each photo As IStorageFile In myPhotos
